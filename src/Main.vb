@@ -49,6 +49,32 @@ Public Class Main
 #Region " Nastavenie formu "
     Private GraphicsInitialized As Boolean = False
 
+    Private Sub InitializeGraphics()
+        FldSize = New Size(10, 20)
+        SqSize = New Size(20, 20)
+        Dim colors() As Color = {Color.DeepSkyBlue, Color.Gold, Color.MediumOrchid, Color.LimeGreen, Color.Crimson, Color.RoyalBlue, Color.DarkOrange}
+        For i As Integer = 0 To 6
+            SqBrushes(i) = New SolidBrush(colors(i))
+        Next
+        SqPens(0) = New Pen(Color.FromArgb(64, 0, 0, 0))
+        SqPens(1) = New Pen(Color.FromArgb(128, 255, 255, 255))
+        FontFml = FontFamily.GenericSansSerif
+        StrFmt = New StringFormat
+        BigFnt = New Font(FontFml, 20, FontStyle.Bold)
+        SmallFnt = New Font(FontFml, 10)
+        BgPath = New Drawing2D.GraphicsPath
+        For i As Integer = 0 To 3
+            SqPath(i) = New Drawing2D.GraphicsPath
+        Next
+        TextPath = New Drawing2D.GraphicsPath
+        pnlField.Bounds = New Rectangle(0, 0, FldSize.Width * SqSize.Width, FldSize.Height * SqSize.Height)
+        ' The strip below the field holds the 4 x 4 preview with 10 px around it.
+        Dim stripHeight As Integer = 4 * SqSize.Height + 20
+        ClientSize = New Size(pnlField.Width, pnlField.Height + stripHeight)
+        btnMenu.Location = New Point(ClientSize.Width - btnMenu.Width - 5, ClientSize.Height - btnMenu.Height - 5)
+        Glass.Setup(Me, 0, 0, stripHeight, 0, BackColor)
+        GraphicsInitialized = True
+    End Sub
     Private Sub btnMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMenu.Click
         btnMenu.ContextMenuStrip.Show(btnMenu, 0, btnMenu.Height)
     End Sub
@@ -239,8 +265,8 @@ Public Class Main
         InitializeGraphics()
         ' The unfinished game is stored per user. The best-score table lives in common application
         ' data and is shared by all users.
-        GameConf = New Configuration("Tetrix", "savedGame.bin", Environment.SpecialFolder.ApplicationData, Configuration.ErrorMessages.Load Or Configuration.ErrorMessages.Save)
-        BestScoreConf = New Configuration("Tetrix", "bestScore.bin", Environment.SpecialFolder.CommonApplicationData, Configuration.ErrorMessages.Load Or Configuration.ErrorMessages.Save Or Configuration.ErrorMessages.Access)
+        GameConf = New Configuration("Tetrix", "savedGame.bin", Environment.SpecialFolder.ApplicationData, Configuration.ErrorMessages.Loading Or Configuration.ErrorMessages.Saving)
+        BestScoreConf = New Configuration("Tetrix", "bestScore.bin", Environment.SpecialFolder.CommonApplicationData, Configuration.ErrorMessages.Loading Or Configuration.ErrorMessages.Saving Or Configuration.ErrorMessages.ChangingACL)
         GameLoad()
         Invalidate()
         pnlField.Invalidate()
@@ -439,6 +465,52 @@ Public Class Main
             Return False
         End If
     End Function
+    ''' <summary>
+    ''' The seven pieces (I, O, T, S, Z, J, L) in their four phases. Each phase is a 4 x 4 box, one
+    ''' hex digit a row from the top, the highest bit the left column.
+    ''' </summary>
+    Private Shared ReadOnly Shapes(,) As Integer = { _
+        {&HF000, &H4444, &HF000, &H4444}, _
+        {&HCC00, &HCC00, &HCC00, &HCC00}, _
+        {&HE400, &H2620, &H4E0, &H8C80}, _
+        {&H6C00, &H4620, &H6C0, &H8C40}, _
+        {&HC600, &H2640, &HC60, &H4C80}, _
+        {&H8E00, &H6440, &HE20, &H44C0}, _
+        {&H2E00, &H4460, &HE80, &HC440}}
+    Private Function ShapeCells(ByVal type As Byte, ByVal phase As Byte) As Point()
+        Dim cells As New List(Of Point)
+        For i As Integer = 0 To 15
+            If (Shapes(type, phase) And (&H8000 >> i)) <> 0 Then cells.Add(New Point(i Mod 4, i \ 4))
+        Next
+        Return cells.ToArray
+    End Function
+    Private Sub NewObject()
+        ObjectType = NextObjectType
+        NextObjectType = CByte(rnd.Next(0, 7))
+        ObjectPhase = 0
+        ObjectPos = New Point((FldSize.Width - 4) \ 2, 0)
+        RotateSquares(0, True)
+        Dim preview() As Point = ShapeCells(NextObjectType, 0)
+        For i As Integer = 0 To 3
+            PreviewSquares(i) = New Square(preview(i), NextObjectType)
+        Next
+    End Sub
+    Private Sub RotateSquares(ByVal phase As Byte, ByVal newObject As Boolean)
+        Dim tp() As Point = ShapeCells(ObjectType, phase)
+        For i As Integer = 0 To 3
+            tp(i) += ObjectPos
+        Next
+        If newObject Then
+            For Each p As Point In tp
+                FallingSquares.Add(New Square(p, ObjectType))
+            Next
+        ElseIf Not CheckCollision(tp) Then
+            For i As Integer = 0 To 3
+                FallingSquares(i).Position = tp(i)
+            Next
+            ObjectPhase = phase
+        End If
+    End Sub
     Private Function CheckCollision(ByVal tp() As Point) As Boolean
         'Skontroluj ci sa nejedna o kolizny bod
         For Each point As Point In tp
