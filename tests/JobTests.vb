@@ -1,7 +1,6 @@
 ''' <summary>
 ''' One test a job, through Main's handlers as the program joins them.
 ''' </summary>
-<Collection("WinForms")>
 Public Class JobTests
 
     <Fact>

@@ -1,7 +1,6 @@
 ''' <summary>
 ''' The rules that the jobs rest on.
 ''' </summary>
-<Collection("WinForms")>
 Public Class RuleTests
 
     <Fact>
