@@ -87,8 +87,8 @@ Module Game
         Next
     End Sub
 
-    Function Row(ByVal y As Integer, Optional ByVal count As Integer = 10) As Point()
-        Return Array.ConvertAll(Of Integer, Point)(Enumerable.Range(0, count).ToArray, Function(x) New Point(x, y))
+    Function Row(ByVal y As Integer) As Point()
+        Return Array.ConvertAll(Of Integer, Point)(Enumerable.Range(0, 10).ToArray, Function(x) New Point(x, y))
     End Function
 
     ''' <summary>Ticks until the falling piece settles.</summary>
@@ -99,14 +99,13 @@ Module Game
         Loop
     End Sub
 
-    Function SaveBestScores(ByVal ParamArray lines() As Integer) As List(Of Tetrix.Main.TabEntry)
+    Sub SaveBestScores(ByVal ParamArray lines() As Integer)
         Dim table As New List(Of Tetrix.Main.TabEntry)
         For Each l As Integer In lines
             table.Add(New Tetrix.Main.TabEntry("hráč " & l, l, New Date(2009, 7, 18)))
         Next
         BestScores.Save(table)
-        Return table
-    End Function
+    End Sub
 
     Function BestScores() As Tetrix.Configuration
         Dim conf As New Tetrix.Configuration("Tetrix", "bestScore.bin")
