@@ -72,7 +72,7 @@ Public Class Configuration
     ''' <summary>
     ''' deklarácie
     ''' </summary>
-    Private bf As New BinaryFormatter
+    Private bf As New BinaryFormatter With {.Binder = New SavedTypesBinder}
     Private fs As FileStream
 
     Public Function Save(ByVal what As Object) As Boolean
@@ -146,6 +146,24 @@ Public Class Configuration
             Return False
         End Try
     End Function
+
+    ''' <summary>
+    ''' Súbor môže prepísať aj iný užívateľ (GrantAccessToAllUsers), preto Load prečíta len typy, ktoré program ukladá.
+    ''' </summary>
+    Private Class SavedTypesBinder
+        Inherits Runtime.Serialization.SerializationBinder
+        Private Shared ReadOnly Allowed() As Type = {GetType(ArrayList), GetType(List(Of )), GetType(Point), GetType(String), GetType(Date)}
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim t As Type = Type.GetType(typeName & ", " & assemblyName, True)
+            If Not IsAllowed(t) Then Throw New Runtime.Serialization.SerializationException(typeName)
+            Return t
+        End Function
+        Private Shared Function IsAllowed(ByVal t As Type) As Boolean
+            If t.HasElementType Then Return IsAllowed(t.GetElementType)
+            If t.IsConstructedGenericType Then Return IsAllowed(t.GetGenericTypeDefinition) AndAlso Array.TrueForAll(t.GetGenericArguments, AddressOf IsAllowed)
+            Return t.IsPrimitive OrElse t.Assembly Is GetType(SavedTypesBinder).Assembly OrElse Array.IndexOf(Allowed, t) >= 0
+        End Function
+    End Class
 
     Enum ErrorMessages
         None = 0

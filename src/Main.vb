@@ -387,6 +387,8 @@ Public Class Main
                     'Score to score
                     FinishedLines += 1
                     Interval = CalculateInterval(FinishedLines)
+                    ' The new speed applies at once, unless Down holds the fast drop; its release restores it.
+                    If Not isKeyDown Then Timer.Interval = Interval
                     'Musis to riadok zmanzavit
                     For Each Sq As Square In List(i)
                         StillSquares.Remove(Sq)

@@ -91,6 +91,7 @@ Public Class JobTests
             Assert.Equal(5, Cells(main, "StillSquares").Count)
             Assert.Equal(1S, Member(main, "FinishedLines"))
             Assert.Equal(545, Member(main, "Interval"))
+            Assert.Equal(545, CType(Member(main, "Timer"), Timer).Interval)
         End Using
     End Sub
 

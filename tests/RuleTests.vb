@@ -68,5 +68,9 @@ Public Class RuleTests
         End Using
         Assert.Null(shown)
         Assert.True(missing.Delete)
+
+        ' Any user may rewrite the shared file; Load reads back only the types the program saves.
+        missing.Save(New Dictionary(Of String, Integer))
+        Assert.Null(missing.Load)
     End Sub
 End Class
