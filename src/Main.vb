@@ -257,7 +257,7 @@ Public Class Main
             GameSave()
         End If
     End Sub
-    Private Sub ENTRY_POINT__Initializing(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Main_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The panel must exist before GameStatus is set, because the setter invalidates pnlField.
         pnlField = New MyPanel
         Controls.Add(pnlField)
