@@ -371,18 +371,18 @@ Public Class Main
         ' Settled squares are bucketed by row, and rows are scanned top to bottom. Clearing row i
         ' shifts every bucket above it down one without rebucketing. For example, if rows 18 and
         ' 19 are full, rows 0–17 end up two rows lower.
-        Dim List(FldSize.Height - 1) As List(Of Square)
+        Dim Rows(FldSize.Height - 1) As List(Of Square)
         For Each s As Square In StillSquares
-            If List(s.Position.Y) Is Nothing Then
-                List(s.Position.Y) = New List(Of Square)
+            If Rows(s.Position.Y) Is Nothing Then
+                Rows(s.Position.Y) = New List(Of Square)
             End If
-            List(s.Position.Y).Add(s)
+            Rows(s.Position.Y).Add(s)
         Next
-        For i As Integer = 0 To List.GetUpperBound(0)
-            If Not List(i) Is Nothing Then
+        For i As Integer = 0 To Rows.GetUpperBound(0)
+            If Not Rows(i) Is Nothing Then
                 ' A row counts as full when its square count equals the field width. This holds
                 ' only while no two settled squares share a cell.
-                If List(i).Count = FldSize.Width Then
+                If Rows(i).Count = FldSize.Width Then
                     'Riadok je plny
                     'Score to score
                     FinishedLines += 1
@@ -390,13 +390,13 @@ Public Class Main
                     ' The new speed applies at once, unless Down holds the fast drop; its release restores it.
                     If Not isKeyDown Then Timer.Interval = Interval
                     'Musis to riadok zmanzavit
-                    For Each Sq As Square In List(i)
+                    For Each Sq As Square In Rows(i)
                         StillSquares.Remove(Sq)
                     Next
                     'A vsetky pater zniz o riadok
                     For j As Integer = 0 To i - 1
-                        If Not List(j) Is Nothing Then
-                            For Each Sq As Square In List(j)
+                        If Not Rows(j) Is Nothing Then
+                            For Each Sq As Square In Rows(j)
                                 Sq.Position += New Point(0, 1)
                             Next
                         End If
