@@ -222,9 +222,9 @@ Public Class Main
 
             'Vykresleni textov
             'Text: riadky
-            TextPath.AddString("Riadky", FontFml, 0, 14, New Point(4 * SqSize.Width + 20, FldSize.Height * SqSize.Height + 10), StrFmt)
+            TextPath.AddString("Riadky", FontFml, 0, 14, New Point(4 * SqSize.Width + 20, OffsetY), StrFmt)
             'Text: pocet riadkov
-            TextPath.AddString(CStr(FinishedLines), FontFml, 0, 28, New Point(4 * SqSize.Width + 20, FldSize.Height * SqSize.Height + 10 + 25), StrFmt)
+            TextPath.AddString(CStr(FinishedLines), FontFml, 0, 28, New Point(4 * SqSize.Width + 20, OffsetY + 25), StrFmt)
             G.FillPath(Drawing.Brushes.White, TextPath)
             TextPath.Reset()
         End If
