@@ -557,9 +557,9 @@ Public Class Main
             ' lines compare as 0.
             Return Math.Sign(other.Lines - Lines)
         End Function
-        Sub New(ByVal nameVal As String, ByVal linesVal As String, ByVal timeVal As Date)
+        Sub New(ByVal nameVal As String, ByVal linesVal As Int16, ByVal timeVal As Date)
             Name = nameVal
-            Lines = CShort(linesVal)
+            Lines = linesVal
             Time = timeVal
         End Sub
     End Class
